@@ -1503,6 +1503,9 @@ Public Class frmDataReader
                 End If
             End If
 
+            'display plot of gage height
+            PlotIt()
+
         End If
 
     End Sub

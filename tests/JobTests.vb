@@ -75,6 +75,28 @@ Module JobTests
         Check("open excised precip: range", Form.lblRange.Text = Shown(60, 120))
     End Sub
 
+    Public Sub OpenExcisedHydroDataPlotsEachHeaderLayout()
+        ClearAll()
+        ClickWithFile(Form.memOpenGage, DataFile("03/01/2020 00:00,1", "03/01/2020 01:00,2"))
+        ClearAll()
+        ClickWithFile(Form.menOpenExcisedHydroData, DataFile("Date and Time" & Tab & "Gauge Height" & Tab & "Piezometric Level", "3/2/2020" & Tab & "1" & Tab & "10", "3/2/2020 1:00:00 AM" & Tab & "2" & Tab & "20"))
+        Check("excised hydro, gauge and well: range", Form.lblRange.Text = "3/2/2020 to 3/2/2020 1:00:00 AM")
+        Mouse(Form.pnlPlot, "OnMouseMove", MouseButtons.None, 25)
+        Check("excised hydro, gauge and well: both filled", Form.lblGagePosition.Text = "gauge: 1" AndAlso Form.lblWellPosition.Text = "well: 10")
+
+        ClearAll()
+        ClickWithFile(Form.menOpenExcisedHydroData, DataFile("Date and Time" & Tab & "Gauge Height", "3/3/2020" & Tab & "5", "3/3/2020 1:00:00 AM" & Tab & "6"))
+        Check("excised hydro, gauge only: range", Form.lblRange.Text = "3/3/2020 to 3/3/2020 1:00:00 AM")
+        Mouse(Form.pnlPlot, "OnMouseMove", MouseButtons.None, 25)
+        Check("excised hydro, gauge only: gauge filled", Form.lblGagePosition.Text = "gauge: 5" AndAlso Form.lblWellPosition.Text = "")
+
+        ClearAll()
+        ClickWithFile(Form.menOpenExcisedHydroData, DataFile("Date and Time" & Tab & "Piezometric Level", "3/4/2020" & Tab & "7", "3/4/2020 1:00:00 AM" & Tab & "8"))
+        Check("excised hydro, other header: range", Form.lblRange.Text = "3/4/2020 to 3/4/2020 1:00:00 AM")
+        Mouse(Form.pnlPlot, "OnMouseMove", MouseButtons.None, 25)
+        Check("excised hydro, other header: well filled", Form.lblGagePosition.Text = "" AndAlso Form.lblWellPosition.Text = "well: 7")
+    End Sub
+
     Public Sub ExportDisplayHydroDataLayouts()
         ClearAll()
         ClickWithFile(Form.memOpenGage, DataFile("03/01/2020 00:00,1", "03/01/2020 01:00,2", "03/01/2020 02:00,3"))
