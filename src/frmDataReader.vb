@@ -436,7 +436,7 @@ Public Class frmDataReader
 
                     fn = file.FileName
                     s = "Date and Time" & vbTab & "Gauge Height" & vbTab & "Piezometric Level" & vbCrLf
-                    w = 1
+                    w = 0
                     For i = 0 To Gage.Length - 1
                         ' The series are assumed to be in ascending time, so the first sample
                         ' after the window ends the scan.
@@ -444,15 +444,16 @@ Public Class frmDataReader
                         If GageSerialDate(i) >= DateMin Then
                             ' Gauge rows earlier than the first well time have nothing to
                             ' interpolate from and get -9999.9.
-                            If GageSerialDate(i) < WellSerialDate(w - 1) Or Not PlotWell Then
+                            If GageSerialDate(i) < WellSerialDate(0) Or Not PlotWell Then
                                 n = -9999.9
                             Else
-                                ' Once w has reached Well.Length - 2 no further interval is
-                                ' searched, and the row gets -9999.9.
-                                If w < Well.Length - 2 Then
+                                ' The pair searched runs from (0, 1) to (Well.Length - 2,
+                                ' Well.Length - 1). With fewer than two well samples there is no
+                                ' pair, and the row gets -9999.9.
+                                If w < Well.Length - 1 Then
                                     Do
                                         w = w + 1
-                                    Loop Until w >= Well.Length - 2 Or WellSerialDate(w) >= GageSerialDate(i)
+                                    Loop Until w >= Well.Length - 1 Or WellSerialDate(w) >= GageSerialDate(i)
                                     ' This is linear interpolation between the two well samples
                                     ' that bracket the gauge time. For example, a well level of
                                     ' 10.0 at 730119.0 and 12.0 at 730120.0 gives 10.5 for a gauge

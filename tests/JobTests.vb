@@ -121,6 +121,17 @@ Module JobTests
         Check("export hydro, well only", IO.File.ReadAllLines(well).SequenceEqual({"Date and Time" & Tab & "Piezometric Level", "3/1/2020" & Tab & "10", "3/1/2020 1:00:00 AM" & Tab & "11"}))
     End Sub
 
+    Public Sub ExportDisplayHydroDataInterpolatesEveryWellInterval()
+        ClearAll()
+        ClickWithFile(Form.memOpenGage, DataFile("03/01/2020 00:00,1", "03/01/2020 00:15,1", "03/01/2020 01:30,1", "03/01/2020 02:30,1", "03/01/2020 03:00,1"))
+        ClickWithFile(Form.menOpenWell, DataFile("03/01/2020 00:00,10", "03/01/2020 01:00,12", "03/01/2020 02:00,20", "03/01/2020 03:00,21"))
+        Dim path As String = NewPath()
+        ClickWithFile(Form.menFileExportDisplayHydroData, path)
+        Dim levels As Double() = IO.File.ReadAllLines(path).Skip(1).Select(Function(l) CDbl(l.Split(vbTab)(2))).ToArray()
+        Dim expected As Double() = {10, 10.5, 16, 20.5, 21}
+        Check("interpolation: " & String.Join(" ", levels), levels.Length = 5 AndAlso Enumerable.Range(0, 5).All(Function(i) Math.Abs(levels(i) - expected(i)) < 0.000001))
+    End Sub
+
     Public Sub ExportDisplayPrecipData()
         ClearAll()
         ClickWithFile(Form.memOpenPrecip, DataFile("03/01/2020 00:00,0.1", "03/01/2020 01:00,0.2"))
