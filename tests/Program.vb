@@ -14,10 +14,10 @@ Module Program
     ''' </summary>
     ReadOnly Paths As New Queue(Of String)
     ''' <summary>
-    ''' The captions of the message boxes answered since the last Clear.
+    ''' The captions of the message boxes answered since the last ClearAll.
     ''' </summary>
     Friend ReadOnly Captions As New List(Of String)
-    Friend Form As frmDataReader
+    Friend MainForm As frmDataReader
     ReadOnly Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "DateReaderTests" & Process.GetCurrentProcess().Id)
     Dim FilesMade As Integer
 
@@ -36,10 +36,10 @@ Module Program
         AddHandler start.Tick, Sub()
                                    If Application.OpenForms.Count = 0 Then Exit Sub
                                    start.Stop()
-                                   Form = TryCast(Application.OpenForms(0), frmDataReader)
-                                   AddHandler Form.Shown, Sub()
+                                   MainForm = TryCast(Application.OpenForms(0), frmDataReader)
+                                   AddHandler MainForm.Shown, Sub()
                                                               RunTests()
-                                                              Form.Close()
+                                                              MainForm.Close()
                                                           End Sub
                                End Sub
         start.Start()
@@ -98,6 +98,15 @@ Module Program
     End Sub
 
     ''' <summary>
+    ''' This clicks an export menu item, saves to a new path and returns the lines written.
+    ''' </summary>
+    Function Export(ByVal item As ToolStripMenuItem) As String()
+        Dim path As String = NewPath()
+        ClickWithFile(item, path)
+        Return IO.File.ReadAllLines(path)
+    End Function
+
+    ''' <summary>
     ''' This writes the lines as a data file, CR LF after each unless endWithNewline is False.
     ''' </summary>
     Function DataFile(ByVal endWithNewline As Boolean, ByVal ParamArray lines() As String) As String
@@ -130,7 +139,7 @@ Module Program
     ''' This empties all data through the menu and forgets the message boxes seen so far.
     ''' </summary>
     Sub ClearAll()
-        Form.memClearAllData.PerformClick()
+        MainForm.memClearAllData.PerformClick()
         Captions.Clear()
     End Sub
 
