@@ -99,22 +99,12 @@ Module JobTests
     End Sub
 
     Public Sub ExportDisplayHydroDataLayouts()
-        ClearAll()
-        ClickWithFile(MainForm.memOpenGage, DataFile("03/01/2020 00:00,1", "03/01/2020 01:00,2", "03/01/2020 02:00,3"))
-        ClickWithFile(MainForm.menOpenWell, DataFile("03/01/2020 00:00,10", "03/01/2020 02:00,12"))
-        Dim lines As String() = Export(MainForm.menFileExportDisplayHydroData)
-        Check("export hydro, gauge and well: header", lines(0) = "Date and Time" & Tab & "Gauge Height" & Tab & "Piezometric Level")
-        Check("export hydro, gauge and well: three columns a gauge row", lines.Length = 4 AndAlso lines(2).StartsWith("3/1/2020 1:00:00 AM" & Tab & "2" & Tab))
-        Check("export hydro: success box", Captions.Contains("Output Successful!"))
-
-        ClearAll()
-        ClickWithFile(MainForm.memOpenGage, DataFile("03/01/2020 00:00,1", "03/01/2020 01:00,2"))
-        Dim gauge As String() = Export(MainForm.menFileExportDisplayHydroData)
-        Check("export hydro, gauge only", gauge.SequenceEqual({"Date and Time" & Tab & "Gauge Height", "3/1/2020" & Tab & "1", "3/1/2020 1:00:00 AM" & Tab & "2"}))
-
+        ' The gauge and well layout is checked in the interpolation test, gauge only in the zoom
+        ' test.
         ClearAll()
         ClickWithFile(MainForm.menOpenWell, DataFile("03/01/2020 00:00,10", "03/01/2020 01:00,11"))
         Dim well As String() = Export(MainForm.menFileExportDisplayHydroData)
+        Check("export hydro: success box", Captions.SequenceEqual({"Output Successful!"}))
         Check("export hydro, well only", well.SequenceEqual({"Date and Time" & Tab & "Piezometric Level", "3/1/2020" & Tab & "10", "3/1/2020 1:00:00 AM" & Tab & "11"}))
     End Sub
 
@@ -122,7 +112,9 @@ Module JobTests
         ClearAll()
         ClickWithFile(MainForm.memOpenGage, DataFile("03/01/2020 00:00,1", "03/01/2020 00:15,1", "03/01/2020 01:30,1", "03/01/2020 02:30,1", "03/01/2020 03:00,1"))
         ClickWithFile(MainForm.menOpenWell, DataFile("03/01/2020 00:00,10", "03/01/2020 01:00,12", "03/01/2020 02:00,20", "03/01/2020 03:00,21"))
-        Dim levels As Double() = Export(MainForm.menFileExportDisplayHydroData).Skip(1).Select(Function(l) CDbl(l.Split(vbTab)(2))).ToArray()
+        Dim lines As String() = Export(MainForm.menFileExportDisplayHydroData)
+        Check("interpolation: three-column header", lines(0) = "Date and Time" & Tab & "Gauge Height" & Tab & "Piezometric Level")
+        Dim levels As Double() = lines.Skip(1).Select(Function(l) CDbl(l.Split(vbTab)(2))).ToArray()
         Dim expected As Double() = {10, 10.5, 16, 20.5, 21}
         Check("interpolation: " & String.Join(" ", levels), levels.Length = 5 AndAlso Enumerable.Range(0, 5).All(Function(i) Math.Abs(levels(i) - expected(i)) < 0.000001))
     End Sub
