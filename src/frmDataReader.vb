@@ -9,6 +9,7 @@ Public Class frmDataReader
     Dim InputString As System.IO.StreamReader
     Dim EndofFile As Boolean = False
     Dim Missing As Boolean  'carria return or double comma
+    Dim DateMissing As Boolean  'empty or unparseable date on the current line
     Dim DataProcessed As Boolean
     Dim PlotGage As Boolean
     Dim PlotPrecip As Boolean
@@ -93,6 +94,7 @@ Public Class frmDataReader
         ' EndofFile is shared by every reader and is left True by the previous read, so it must be
         ' cleared before reading.
         EndofFile = False
+        ErrorsThrown = 0
         DataProcessed = False
 
         file.RestoreDirectory = True
@@ -113,8 +115,11 @@ Public Class frmDataReader
             Do
                 d = Getdate()
                 ' More than five parse errors (each already shown in a message box) end the load
-                ' at this point. DataProcessed stays False, so nothing is plotted.
+                ' at this point. The series is emptied and DataProcessed stays False, so nothing is
+                ' plotted.
                 If ErrorsThrown > 5 Then
+                    InputString.Close()
+                    ReDim GageDate(0), Gage(0), GageSerialDate(0)
                     ErrorsThrown = 0
                     Exit Sub
                 End If
@@ -177,6 +182,7 @@ Public Class frmDataReader
         Dim d As Date
 
         EndofFile = False
+        ErrorsThrown = 0
         DataProcessed = False
 
         file.RestoreDirectory = True
@@ -196,6 +202,8 @@ Public Class frmDataReader
                 d = Getdate()
                 n = GetNumber()
                 If ErrorsThrown > 5 Then
+                    InputString.Close()
+                    ReDim PrecipDate(0), Precip(0), PrecipSerialDate(0)
                     ErrorsThrown = 0
                     Exit Sub
                 End If
@@ -251,6 +259,7 @@ Public Class frmDataReader
         Dim d As Date
         Dim n1 As Double
         EndofFile = False
+        ErrorsThrown = 0
         DataProcessed = False
 
         file.RestoreDirectory = True
@@ -274,6 +283,8 @@ Public Class frmDataReader
                 Dim m As Boolean = Missing
                 n1 = GetNumber()
                 If ErrorsThrown > 5 Then
+                    InputString.Close()
+                    ReDim GageDate(0), Gage(0), GageSerialDate(0), PrecipDate(0), Precip(0), PrecipSerialDate(0)
                     ErrorsThrown = 0
                     Exit Sub
                 End If
@@ -347,6 +358,7 @@ Public Class frmDataReader
         Dim d As Date
 
         EndofFile = False
+        ErrorsThrown = 0
         DataProcessed = False
 
         file.RestoreDirectory = True
@@ -366,6 +378,8 @@ Public Class frmDataReader
                 d = Getdate()
                 n = GetNumber()
                 If ErrorsThrown > 5 Then
+                    InputString.Close()
+                    ReDim WellDate(0), Well(0), WellSerialDate(0)
                     ErrorsThrown = 0
                     Exit Sub
                 End If
@@ -612,6 +626,7 @@ Public Class frmDataReader
                 BeginAtTime = Math.Min(DateMax, Math.Max(DateMin, (e.X - PanelMargin) / DateScale + DateMin))
                 g = pnlPlot.CreateGraphics
                 g.DrawLine(System.Drawing.Pens.Red, New Point(WorldToPoint(BeginAtTime, 0, PanelMargin, DateMax, DateMin, 1, 0, DateScale, 1).X, 0), New Point(WorldToPoint(BeginAtTime, 0, PanelMargin, DateMax, DateMin, 1, 0, DateScale, 1).X, pnlPlot.Height))
+                g.Dispose()
             End If
         End If
 
@@ -912,6 +927,7 @@ Public Class frmDataReader
 
         If DateString.Length = 0 Then
             Missing = True
+            DateMissing = True
             ' An empty field or an unparseable date returns this placeholder date and sets
             ' Missing.
             Return #9/9/0009#
@@ -924,8 +940,10 @@ Public Class frmDataReader
                 ErrorsThrown = ErrorsThrown + 1
                 Windows.Forms.MessageBox.Show(ex.Message, "Input error with date " & DateString & " at line #" & GageDate.Length, Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
                 Missing = True
+                DateMissing = True
                 Return #9/9/0009#
             End Try
+            DateMissing = False
             Return CDate(DateString)
         End If
 
@@ -955,9 +973,9 @@ Public Class frmDataReader
             If Delimiter Or EndofFile Then Exit Do
         Loop
 
-        ' Only these exact strings mark a missing value, so "-999.990" would be parsed as a
-        ' number. Missing values come back as -9999.9.
-        If NumberString.Length = 0 Or NumberString = "-999.99" Or NumberString = "999.99" Then
+        ' Only these exact strings, and the -9999.9 the hydro export writes, mark a missing value,
+        ' so "-999.990" would be parsed as a number. Missing values come back as -9999.9.
+        If NumberString.Length = 0 Or NumberString = "-999.99" Or NumberString = "999.99" Or NumberString = "-9999.9" Then
             Missing = True
             Return -9999.9
         Else
@@ -970,8 +988,8 @@ Public Class frmDataReader
                 Return -9999.9
             End Try
             ' Missing is written on every path of GetNumber, so after a date and number pair the
-            ' flag describes the number.
-            Missing = False
+            ' flag describes the number, and a number after a missing date is missing too.
+            Missing = DateMissing
             Return CDbl(NumberString)
         End If
 
@@ -1108,8 +1126,10 @@ Public Class frmDataReader
 
             End If
 
-            If DataProcessed And MousePosition.X >= PanelMargin And MousePosition.X <= (pnlPlot.Width - PanelMargin) Then
-                x = ((MousePosition.X - PanelMargin) / DateScale) + DateMin
+            g.Dispose()
+
+            If DataProcessed And pnlPlot.PointToClient(MousePosition).X >= PanelMargin And pnlPlot.PointToClient(MousePosition).X <= (pnlPlot.Width - PanelMargin) Then
+                x = ((pnlPlot.PointToClient(MousePosition).X - PanelMargin) / DateScale) + DateMin
 
                 With lblMousePosition
                     .Text = Date.MinValue.AddDays(x)
@@ -1190,6 +1210,7 @@ Public Class frmDataReader
         Dim Number As Integer
 
         EndofFile = False
+        ErrorsThrown = 0
         DataProcessed = False
 
         file.RestoreDirectory = True
@@ -1221,6 +1242,8 @@ Public Class frmDataReader
                 d = Getdate()
                 n = GetNumber()
                 If ErrorsThrown > 5 Then
+                    InputString.Close()
+                    ReDim PrecipDate(0), Precip(0), PrecipSerialDate(0)
                     ErrorsThrown = 0
                     Exit Sub
                 End If
@@ -1319,6 +1342,7 @@ Public Class frmDataReader
         Dim Number As Integer
 
         EndofFile = False
+        ErrorsThrown = 0
         DataProcessed = False
 
         file.RestoreDirectory = True
@@ -1359,6 +1383,8 @@ Public Class frmDataReader
                 Do
                     d = Getdate()
                     If ErrorsThrown > 5 Then
+                        InputString.Close()
+                        ReDim GageDate(0), Gage(0), GageSerialDate(0), WellDate(0), Well(0), WellSerialDate(0)
                         ErrorsThrown = 0
                         Exit Sub
                     End If
@@ -1421,6 +1447,8 @@ Public Class frmDataReader
                 Do
                     d = Getdate()
                     If ErrorsThrown > 5 Then
+                        InputString.Close()
+                        ReDim GageDate(0), Gage(0), GageSerialDate(0)
                         ErrorsThrown = 0
                         Exit Sub
                     End If
@@ -1468,6 +1496,8 @@ Public Class frmDataReader
                     Dim m1 As Boolean = Missing
                     n = GetNumber()
                     If ErrorsThrown > 5 Then
+                        InputString.Close()
+                        ReDim WellDate(0), Well(0), WellSerialDate(0)
                         ErrorsThrown = 0
                         Exit Sub
                     End If

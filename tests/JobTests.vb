@@ -80,8 +80,8 @@ Module JobTests
         ClearAll()
         ClickWithFile(MainForm.memOpenGage, DataFile("03/01/2020 00:00,1", "03/01/2020 01:00,2"))
         ClearAll()
-        ClickWithFile(MainForm.menOpenExcisedHydroData, DataFile("Date and Time" & Tab & "Gauge Height" & Tab & "Piezometric Level", "3/2/2020" & Tab & "1" & Tab & "10", "3/2/2020 1:00:00 AM" & Tab & "2" & Tab & "20"))
-        Check("excised hydro, gauge and well: range", MainForm.lblRange.Text = "3/2/2020 to 3/2/2020 1:00:00 AM")
+        ClickWithFile(MainForm.menOpenExcisedHydroData, DataFile("Date and Time" & Tab & "Gauge Height" & Tab & "Piezometric Level", "3/1/2020 11:00:00 PM" & Tab & "0" & Tab & "-9999.9", "3/2/2020" & Tab & "1" & Tab & "10", "3/2/2020 1:00:00 AM" & Tab & "2" & Tab & "20"))
+        Check("excised hydro, gauge and well: range, less the -9999.9 row", MainForm.lblRange.Text = "3/2/2020 to 3/2/2020 1:00:00 AM")
         Mouse(MainForm.pnlPlot, "OnMouseMove", MouseButtons.None, 25)
         Check("excised hydro, gauge and well: both filled", MainForm.lblGagePosition.Text = "gauge: 1" AndAlso MainForm.lblWellPosition.Text = "well: 10")
 
@@ -188,15 +188,20 @@ Module JobTests
 
     Public Sub InputChecks()
         ClearAll()
-        ClickWithFile(MainForm.memOpenGage, DataFile(False, "03/01/2020 00:00,1", "bad date,2", "03/01/2020 00:20,x", "03/01/2020 00:30,", "03/01/2020 00:40,-999.99", "03/01/2020 00:50,999.99", "03/01/2020 01:00,4"))
-        Check("input: a box for the bad date and the non-number only", Captions.SequenceEqual({"Input error with date bad date at line #2", "x at line #3 is not a number.  Please correct input data."}))
-        Check("input: the last line without a newline is kept", MainForm.lblRange.Text = Shown(0, 60))
+        ClickWithFile(MainForm.memOpenGage, DataFile(False, "bad date,2", "03/01/2020 00:00,1", "03/01/2020 00:20,x", "03/01/2020 00:30,", "03/01/2020 00:40,-999.99", "03/01/2020 00:50,999.99", "03/01/2020 01:00,4"))
+        Check("input: a box for the bad date and the non-number only", Captions.SequenceEqual({"Input error with date bad date at line #1", "x at line #2 is not a number.  Please correct input data."}))
+        Check("input: the bad date's line is dropped, the last line without a newline kept", MainForm.lblRange.Text = Shown(0, 60))
         Dim lines As String() = Export(MainForm.menFileExportDisplayHydroData)
         Check("input: missing values are dropped", lines.Length = 3)
+        Captions.Clear()
+        ClickWithFile(MainForm.memOpenGage, DataFile("03/01/2020 00:00,a", "03/01/2020 00:01,b", "03/01/2020 00:02,c", "03/01/2020 00:03,d", "03/01/2020 00:10,1", "03/01/2020 00:20,2"))
+        Check("input: errors count per load", Captions.Count = 4 AndAlso MainForm.lblRange.Text = Shown(10, 20))
 
         ClearAll()
-        ClickWithFile(MainForm.memOpenGage, DataFile("03/01/2020 00:00,a", "03/01/2020 00:01,b", "03/01/2020 00:02,c", "03/01/2020 00:03,d", "03/01/2020 00:04,e", "03/01/2020 00:05,f", "03/01/2020 01:00,4"))
+        ClickWithFile(MainForm.memOpenGage, DataFile("03/01/2020 01:00,4", "03/01/2020 00:00,a", "03/01/2020 00:01,b", "03/01/2020 00:02,c", "03/01/2020 00:03,d", "03/01/2020 00:04,e", "03/01/2020 00:05,f"))
         Check("input: six errors end the load unplotted", Captions.Count = 6 AndAlso Not MainForm.pnlPlot.Visible)
+        ClickWithFile(MainForm.menOpenWell, DataFile("03/01/2020 00:00,1", "03/01/2020 00:30,2"))
+        Check("input: the ended load leaves nothing behind", MainForm.lblRange.Text = Shown(0, 30) AndAlso Captions.Count = 6)
     End Sub
 
 End Module
