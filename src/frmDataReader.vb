@@ -634,8 +634,8 @@ Public Class frmDataReader
 
     Private Sub pnlPlot_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pnlPlot.MouseMove
 
-        Dim gwyi As Integer
-        Dim wwyi As Integer
+        Dim GageIndex As Integer
+        Dim WellIndex As Integer
         Dim d As Date
 
         If DataProcessed And e.X >= PanelMargin And e.X <= (pnlPlot.Width - PanelMargin) Then
@@ -653,9 +653,9 @@ Public Class frmDataReader
 
                 ' The value shown is that of a sample adjacent to the cursor time, not an
                 ' interpolated value.
-                gwyi = FindDate(x, GageSerialDate)
-                If gwyi > -1 Then
-                    lblGagePosition.Text = "gauge: " & Gage(gwyi)
+                GageIndex = FindDate(x, GageSerialDate)
+                If GageIndex > -1 Then
+                    lblGagePosition.Text = "gauge: " & Gage(GageIndex)
                 Else
                     lblGagePosition.Text = ""
                 End If
@@ -664,9 +664,9 @@ Public Class frmDataReader
 
             If PlotWell Then
 
-                wwyi = FindDate(x, WellSerialDate)
-                If wwyi > -1 Then
-                    lblWellPosition.Text = "well: " & Well(wwyi)
+                WellIndex = FindDate(x, WellSerialDate)
+                If WellIndex > -1 Then
+                    lblWellPosition.Text = "well: " & Well(WellIndex)
                 Else
                     lblWellPosition.Text = ""
                 End If
@@ -906,7 +906,7 @@ Public Class frmDataReader
     Private Function Getdate() As Date
 
         Dim Number As Integer
-        Dim Delimter As Boolean
+        Dim Delimiter As Boolean
         Dim DateString As String = ""
 
         'Read file character by character, buiding DateString until EOL or EOF character or format delimiter (line feed, comma, vertical tab, or carriage return)
@@ -915,14 +915,14 @@ Public Class frmDataReader
                 EndofFile = True
             Else
                 Number = InputString.Read
-                Delimter = Number = 9 Or Number = 10 Or Number = 44 Or Number = 13
-                If Not Delimter Then DateString = DateString & Chr(Number)
+                Delimiter = Number = 9 Or Number = 10 Or Number = 44 Or Number = 13
+                If Not Delimiter Then DateString = DateString & Chr(Number)
             End If
 
             ' Leading delimiters are skipped because the loop only stops on a delimiter once
             ' DateString has text. Blank lines and the LF after a CR are therefore passed over,
             ' and a date may contain spaces, e.g. "1/1/2000 06:00".
-            If Delimter And DateString.Length > 0 Or EndofFile Then Exit Do
+            If Delimiter And DateString.Length > 0 Or EndofFile Then Exit Do
         Loop
 
         If DateString.Length = 0 Then
@@ -935,7 +935,7 @@ Public Class frmDataReader
             ' The string is parsed once here only to catch a bad date, then parsed again for the
             ' return value. CDate follows the current culture's date format.
             Try
-                Dim DumDouble As Date = CDate(DateString)
+                Dim DumDate As Date = CDate(DateString)
             Catch ex As Exception
                 ErrorsThrown = ErrorsThrown + 1
                 Windows.Forms.MessageBox.Show(ex.Message, "Input error with date " & DateString & " at line #" & GageDate.Length, Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
@@ -1022,8 +1022,8 @@ Public Class frmDataReader
             Dim End0 As Point
             Dim End1 As Point
             Dim x As Double
-            Dim gwyi As Integer
-            Dim wwyi As Integer
+            Dim GageIndex As Integer
+            Dim WellIndex As Integer
 
             With lblRange
                 .Text = Date.MinValue.AddDays(DateMin) & " to " & Date.MinValue.AddDays(DateMax)
@@ -1137,9 +1137,9 @@ Public Class frmDataReader
 
                 If PlotGage Then
 
-                    gwyi = FindDate(x, GageSerialDate)
-                    If gwyi > -1 Then
-                        lblGagePosition.Text = "gauge: " & Gage(gwyi)
+                    GageIndex = FindDate(x, GageSerialDate)
+                    If GageIndex > -1 Then
+                        lblGagePosition.Text = "gauge: " & Gage(GageIndex)
                     Else
                         lblGagePosition.Text = ""
                     End If
@@ -1148,9 +1148,9 @@ Public Class frmDataReader
 
                 If PlotWell Then
 
-                    wwyi = FindDate(x, WellSerialDate)
-                    If wwyi > -1 Then
-                        lblWellPosition.Text = "well: " & Well(wwyi)
+                    WellIndex = FindDate(x, WellSerialDate)
+                    If WellIndex > -1 Then
+                        lblWellPosition.Text = "well: " & Well(WellIndex)
                     Else
                         lblWellPosition.Text = ""
                     End If
@@ -1205,7 +1205,7 @@ Public Class frmDataReader
         Dim fullFileName As String
         Dim n As Double
         Dim d As Date
-        Dim DumString As String = ""
+        Dim HeaderString As String = ""
         Dim Carriage As Boolean
         Dim Number As Integer
 
@@ -1234,7 +1234,7 @@ Public Class frmDataReader
                 Else
                     Number = InputString.Read
                     Carriage = Number = 13
-                    If Not Carriage Then DumString = DumString & Chr(Number)
+                    If Not Carriage Then HeaderString = HeaderString & Chr(Number)
                 End If
             Loop Until Carriage Or EndofFile
 
@@ -1336,7 +1336,6 @@ Public Class frmDataReader
         Dim n As Double
         Dim n1 As Double
         Dim d As Date
-        Dim DumString As String = ""
         Dim HeaderString As String = ""
         Dim Carriage As Boolean
         Dim Number As Integer
@@ -1364,14 +1363,14 @@ Public Class frmDataReader
                 Else
                     Number = InputString.Read
                     Carriage = Number = 13
-                    If Not Carriage Then DumString = DumString & Chr(Number)
+                    If Not Carriage Then HeaderString = HeaderString & Chr(Number)
                 End If
             Loop Until Carriage Or EndofFile
 
             ' The header written by the hydro export decides the layout. Three columns fill both
             ' gauge and well, two columns fill gauge only, and any other header is read as well
             ' data.
-            If DumString = "Date and Time" & vbTab & "Gauge Height" & vbTab & "Piezometric Level" Then
+            If HeaderString = "Date and Time" & vbTab & "Gauge Height" & vbTab & "Piezometric Level" Then
 
                 ReDim GageDate(0)
                 ReDim Gage(0)
@@ -1438,7 +1437,7 @@ Public Class frmDataReader
                     lblMousePosition.Visible = True
                 End If
 
-            ElseIf DumString = "Date and Time" & vbTab & "Gauge Height" Then
+            ElseIf HeaderString = "Date and Time" & vbTab & "Gauge Height" Then
 
                 ReDim GageDate(0)
                 ReDim Gage(0)
