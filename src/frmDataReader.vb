@@ -87,7 +87,6 @@ Public Class frmDataReader
         ReDim GageSerialDate(0)
 
         Dim file As New OpenFileDialog
-        Dim fullFileName As String
         Dim n As Double
         Dim d As Date
 
@@ -177,7 +176,6 @@ Public Class frmDataReader
         ReDim PrecipSerialDate(0)
 
         Dim file As New OpenFileDialog
-        Dim fullFileName As String
         Dim n As Double
         Dim d As Date
 
@@ -254,7 +252,6 @@ Public Class frmDataReader
         ReDim PrecipSerialDate(0)
 
         Dim file As New OpenFileDialog
-        Dim fullFileName As String
         Dim n As Double
         Dim d As Date
         Dim n1 As Double
@@ -297,7 +294,6 @@ Public Class frmDataReader
                     ReDim Preserve GageDate(GageDate.Length)
                     GageSerialDate(GageSerialDate.Length - 1) = d.Subtract(Date.MinValue).Duration.TotalDays
                     ReDim Preserve GageSerialDate(GageSerialDate.Length)
-                    Dim d1 As Date = Date.MinValue.AddDays(GageSerialDate(GageSerialDate.Length - 2))
 
                     Gage(Gage.Length - 1) = n
                     ReDim Preserve Gage(Gage.Length)
@@ -353,7 +349,6 @@ Public Class frmDataReader
         ReDim WellSerialDate(0)
 
         Dim file As New OpenFileDialog
-        Dim fullFileName As String
         Dim n As Double
         Dim d As Date
 
@@ -636,7 +631,6 @@ Public Class frmDataReader
 
         Dim GageIndex As Integer
         Dim WellIndex As Integer
-        Dim d As Date
 
         If DataProcessed And e.X >= PanelMargin And e.X <= (pnlPlot.Width - PanelMargin) Then
             Dim x As Double
@@ -645,8 +639,7 @@ Public Class frmDataReader
             ' = 136 at 55.3 px per day is about 2.007 days after DateMin.
             x = ((e.X - PanelMargin) / DateScale) + DateMin
             With lblMousePosition
-                d = Date.MinValue
-                .Text = d.AddDays(x)
+                .Text = Date.MinValue.AddDays(x)
             End With
 
             If PlotGage Then
@@ -1015,7 +1008,6 @@ Public Class frmDataReader
             Dim yoffset As Double
             Dim P0 As Point
             Dim P1 As Point
-            Dim P As Point
             Dim Beg0 As Point
             Dim Beg1 As Point
             Dim PM As Point
@@ -1202,7 +1194,6 @@ Public Class frmDataReader
         ReDim PrecipSerialDate(0)
 
         Dim file As New OpenFileDialog
-        Dim fullFileName As String
         Dim n As Double
         Dim d As Date
         Dim HeaderString As String = ""
@@ -1332,7 +1323,6 @@ Public Class frmDataReader
     Private Sub menOpenExcisedHydroData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menOpenExcisedHydroData.Click
 
         Dim file As New OpenFileDialog
-        Dim fullFileName As String = ""
         Dim n As Double
         Dim n1 As Double
         Dim d As Date
@@ -1387,11 +1377,8 @@ Public Class frmDataReader
                         ErrorsThrown = 0
                         Exit Sub
                     End If
-                    Dim m2 As Boolean = Missing
                     n = GetNumber()
                     n1 = GetNumber()
-                    Dim m1 As Boolean = Missing
-                    Dim m As Boolean = Missing
 
                     ' Missing here comes from the second number only, so the piezometric value
                     ' alone decides whether the row is kept. Gauge and well always gain a row
@@ -1451,9 +1438,7 @@ Public Class frmDataReader
                         ErrorsThrown = 0
                         Exit Sub
                     End If
-                    Dim m1 As Boolean = Missing
                     n = GetNumber()
-                    Dim m As Boolean = Missing
 
                     If Not Missing Then
                         GageDate(GageDate.Length - 1) = d
@@ -1492,7 +1477,6 @@ Public Class frmDataReader
 
                 Do
                     d = Getdate()
-                    Dim m1 As Boolean = Missing
                     n = GetNumber()
                     If ErrorsThrown > 5 Then
                         InputString.Close()
@@ -1500,7 +1484,6 @@ Public Class frmDataReader
                         ErrorsThrown = 0
                         Exit Sub
                     End If
-                    Dim m As Boolean = Missing
 
                     If Not Missing Then
                         WellDate(WellDate.Length - 1) = d
