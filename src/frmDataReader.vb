@@ -902,7 +902,7 @@ Public Class frmDataReader
         Dim Delimiter As Boolean
         Dim DateString As String = ""
 
-        'Read file character by character, buiding DateString until EOL or EOF character or format delimiter (line feed, comma, vertical tab, or carriage return)
+        'Read file character by character, buiding DateString until EOL or EOF character or format delimiter (line feed, comma, tab, or carriage return)
         Do
             If InputString.Peek < 0 Then
                 EndofFile = True
@@ -948,7 +948,7 @@ Public Class frmDataReader
         Dim Delimiter As Boolean
         Dim NumberString As String = ""
 
-        'Read file character by character, buiding NumberString until EOL or EOF character or format delimiter (line feed, space, comma, vertical tab, or carriage return)
+        'Read file character by character, buiding NumberString until EOL or EOF character or format delimiter (line feed, space, comma, tab, or carriage return)
         Do
             If InputString.Peek < 0 Then
                 EndofFile = True
