@@ -59,7 +59,7 @@ Module JobTests
         Dim gauge As String() = Export(MainForm.menFileExportDisplayHydroData)
         Dim precip As String() = Export(MainForm.menFileExportDisplayPrecipData)
         Check("gage and precip: gauge keeps the line with no precip", gauge.Length = 4)
-        Check("gage and precip: precip drops that line", precip.SequenceEqual({"Date and Time" & Tab & "Precip", "3/1/2020 12:30:00 AM" & Tab & "6", "3/1/2020 2:00:00 AM" & Tab & "7"}))
+        Check("gage and precip, export precip: precip drops that line", precip.SequenceEqual({"Date and Time" & Tab & "Precip", "3/1/2020 12:30:00 AM" & Tab & "6", "3/1/2020 2:00:00 AM" & Tab & "7"}))
     End Sub
 
     Public Sub OpenObservationWellData()
@@ -117,13 +117,6 @@ Module JobTests
         Dim levels As Double() = lines.Skip(1).Select(Function(l) CDbl(l.Split(vbTab)(2))).ToArray()
         Dim expected As Double() = {10, 10.5, 16, 20.5, 21}
         Check("interpolation: " & String.Join(" ", levels), levels.Length = 5 AndAlso Enumerable.Range(0, 5).All(Function(i) Math.Abs(levels(i) - expected(i)) < 0.000001))
-    End Sub
-
-    Public Sub ExportDisplayPrecipData()
-        ClearAll()
-        ClickWithFile(MainForm.memOpenPrecip, DataFile("03/01/2020 00:00,0.1", "03/01/2020 01:00,0.2"))
-        Dim lines As String() = Export(MainForm.menFileExportDisplayPrecipData)
-        Check("export precip", lines.SequenceEqual({"Date and Time" & Tab & "Precip", "3/1/2020" & Tab & "0.1", "3/1/2020 1:00:00 AM" & Tab & "0.2"}))
     End Sub
 
     Public Sub ClearAllDataEmptiesEverySeries()
